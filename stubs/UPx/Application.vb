@@ -23,7 +23,7 @@ Public Class ApplicationClass
     Public Property Timeout As Integer Implements Application.Timeout
 
     Public Sub InitTCP(ByVal Host As String) Implements Application.InitTCP
-        Client = New Net.Sockets.TcpClient(Host, Port)
+        Client = New Net.Sockets.TcpClient(Host, Port) With {.NoDelay = True}
         Reader = New IO.StreamReader(Client.GetStream())
         Writer = New IO.StreamWriter(Client.GetStream())
         Writer.NewLine = vbLf
