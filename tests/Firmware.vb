@@ -7,11 +7,11 @@ Public Class Firmware
     Private ReadOnly Process As Process
     Private ReadOnly Printed As New List(Of String)
 
-    Public Sub New(Optional ByVal WorkingDirectory As String = Nothing)
+    Public Sub New()
         Dim Start As New ProcessStartInfo("mono", """" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UPVFirmware.exe") & """")
         Start.UseShellExecute = False
         Start.RedirectStandardOutput = True
-        Start.WorkingDirectory = If(WorkingDirectory, IO.Path.GetTempPath())
+        Start.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory
         Process = New Process With {.StartInfo = Start}
         AddHandler Process.OutputDataReceived, Sub(Sender, e)
                                                    If e.Data IsNot Nothing Then SyncLock Printed : Printed.Add(e.Data) : End SyncLock
@@ -47,6 +47,22 @@ Public Class Firmware
     ''' </summary>
     Public Function Saw(ByVal Line As String) As Boolean
         Return WaitFor(Function(Printed) Printed = Line) IsNot Nothing
+    End Function
+
+    ''' <summary>
+    ''' The replies the firmware gave to this query, in order.
+    ''' </summary>
+    Public Function Replies(ByVal Query As String) As String()
+        Dim All As String() = Lines()
+        Return Enumerable.Range(0, All.Length - 1).Where(Function(i) All(i) = Query).Select(Function(i) All(i + 1).Substring(3)).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' The values of the last command received with this header.
+    ''' </summary>
+    Public Function Values(ByVal Header As String) As Double()
+        Dim Command As String = Lines().Last(Function(Line) Line.StartsWith(Header & " "))
+        Return Command.Substring(Header.Length + 1).Split(","c).Select(Function(Value) Val(Value)).ToArray()
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
