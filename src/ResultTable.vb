@@ -14,13 +14,13 @@ Public Class ResultTable
         Dim Rows As DataTable = Data.Tables("Distortion").Copy()
         ' Index 0 is the sweep column, 1 and 2 the channels.
         Dim Checked As Boolean() = {True, Channel1, Channel2}
-        Dim LevelUnits As String() = {SweepUnit, Units(1), Units(2)}
+        Dim SweepAndLevelUnits As String() = {SweepUnit, Units(1), Units(2)}
         For Each Column As DataColumn In Rows.Columns.Cast(Of DataColumn)().ToArray()
             Dim Channel As Integer = If(Column.ColumnName.StartsWith("1_"), 1, If(Column.ColumnName.StartsWith("2_"), 2, 0))
             If Not Checked(Channel) Then
                 Rows.Columns.Remove(Column)
             ElseIf Channel = 0 OrElse Column.ColumnName.EndsWith("_Level") Then
-                Column.ColumnName &= " [" & LevelUnits(Channel) & "]"
+                Column.ColumnName &= " [" & SweepAndLevelUnits(Channel) & "]"
             Else
                 Column.ColumnName &= " [" & Unit & "]"
             End If
