@@ -26,7 +26,9 @@ Public Class Form1
         ' Sends a UPx Command to UPx
         UPV.Write(CommandString)
         ' Each command is followed by an error-queue read. A reply not starting with "0" shows the
-        ' error and closes the form, but Me.Close() returns here, so the caller carries on.
+        ' error and closes the form, but Me.Close() returns here, so the caller carries on. The
+        ' connection is closed then and a sweep fails at its next command; once the form is
+        ' disposed, callers show no further message and send no last "*GTL".
         UPV.Write("Syst:Err?")
         Dim ErrorString As String = UPV.Read()
         If Not ErrorString.StartsWith("0") Then
@@ -434,12 +436,12 @@ Public Class Form1
             MyTable.Show()
             MyTable = Nothing
         Catch ex As Exception
-            MessageBox.Show("Unspecified Error.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            If Not IsDisposed Then MessageBox.Show("Unspecified Error.", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             SweepProgressBar.Value = 0
         End Try
 
         EnableControls(True)
-        UPV.Write("*GTL")
+        If Not IsDisposed Then UPV.Write("*GTL")
     End Sub
 
     Private Sub ExitButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitButton.Click
@@ -451,7 +453,7 @@ Public Class Form1
             ' Single quotes in the path are doubled because the path is sent inside a quoted
             ' string.
             UPVCommand("MMEMory:LOAD:STATe '" & SetupTextBox.Text.Replace("'", "''") & "'")
-            UPV.Write("*GTL")
+            If Not IsDisposed Then UPV.Write("*GTL")
             ' Sweeping is possible only after a setup has loaded, since the button starts
             ' disabled.
             StartSweepButton.Enabled = True
@@ -472,7 +474,11 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        UPV.Write("*GTL")
+        Try
+            UPV.Write("*GTL")
+        Catch ex As Exception
+            ' No connection: connecting failed at load.
+        End Try
         UPV.Close()
     End Sub
 

@@ -30,9 +30,10 @@ Public Class ApplicationClass
         Writer.AutoFlush = True
     End Sub
 
-    ' Sends one line; does nothing while no connection is open.
+    ' Sends one line; throws while no connection is open.
     Public Sub Write(ByVal Command As String) Implements Application.Write
-        If Client IsNot Nothing Then Writer.WriteLine(Command)
+        If Client Is Nothing Then Throw New InvalidOperationException("No connection is open.")
+        Writer.WriteLine(Command)
     End Sub
 
     ' Returns the next reply line; a read longer than Timeout throws IOException.
