@@ -122,6 +122,11 @@ Public Class Form1Tests
             Window.StartNumericUpDown.Value = 0.01D
             Window.LogRadioButton.PerformClick()
             Assert.Equal({-40D, 0D}, {Window.StartNumericUpDown.Value, Window.StopNumericUpDown.Value})
+            ' 20 V is 26.02 dBV, above the 26 dBV maximum.
+            Window.LinRadioButton.PerformClick()
+            Window.StopNumericUpDown.Value = 20
+            Window.LogRadioButton.PerformClick()
+            Assert.Equal(26D, Window.StopNumericUpDown.Value)
             Window.FrequencySweepRadioButton.PerformClick()
             Assert.Equal({"Frequency", "Hz", "Hz", "Hz"}, {Window.Label4.Text, Window.Label5.Text, Window.Label6.Text, Window.Label8.Text})
             Assert.Equal({100D, 10000D}, {Window.StartNumericUpDown.Value, Window.StopNumericUpDown.Value})
