@@ -134,8 +134,8 @@ Public Class Form1
             End If
             UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:AXIS FREQ")
             UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:UNIT HZ")
-            UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:LEFT " & LeftValue.ToString & " HZ")
-            UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:RIGHT " & RightValue.ToString & " HZ")
+            UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:LEFT " & LeftValue.ToString(Globalization.CultureInfo.InvariantCulture) & " HZ")
+            UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:RIGHT " & RightValue.ToString(Globalization.CultureInfo.InvariantCulture) & " HZ")
         Else
             UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:AXIS VOLT")
             ' Voltage axes always use linear spacing. With the dBV unit the dB values are already
@@ -144,12 +144,12 @@ Public Class Form1
             ' Write x-axis data to UPx
             If LinRadioButton.Checked Then
                 UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:UNIT V")
-                UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:LEFT " & LeftValue.ToString & " V")
-                UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:RIGHT " & RightValue.ToString & " V")
+                UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:LEFT " & LeftValue.ToString(Globalization.CultureInfo.InvariantCulture) & " V")
+                UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:RIGHT " & RightValue.ToString(Globalization.CultureInfo.InvariantCulture) & " V")
             Else
                 UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:UNIT DBV")
-                UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:LEFT " & LeftValue.ToString & " DBV")
-                UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:RIGHT " & RightValue.ToString & " DBV")
+                UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:LEFT " & LeftValue.ToString(Globalization.CultureInfo.InvariantCulture) & " DBV")
+                UPVCommand("DISPlay:SWEep" & SweepGraph.ToString & ":X:RIGHT " & RightValue.ToString(Globalization.CultureInfo.InvariantCulture) & " DBV")
             End If
         End If
 
@@ -174,18 +174,18 @@ Public Class Form1
         Dim Ind As Integer
         Try
             ' An empty array throws here and the Catch returns String.Empty.
-            Parameters = ValueArray(0).ToString
+            Parameters = ValueArray(0).ToString(Globalization.CultureInfo.InvariantCulture)
             ' With MaxInd equal to the length, the Ind < Length guard stops at the last element,
             ' so every value is sent once.
             For Ind = 1 To MaxInd
                 If Ind < ValueArray.Length Then
                     ' Values below 1e9, which includes all negative dB values, are written with at
                     ' most five decimals. For example, -80.123456 becomes "-80.12346". Larger
-                    ' values are written in exponent format.
+                    ' values are written in exponent format. Both use "." whatever the culture.
                     If ValueArray(Ind) < 1000000000 Then
-                        Parameters = Parameters & "," & ValueArray(Ind).ToString("0.#####")
+                        Parameters = Parameters & "," & ValueArray(Ind).ToString("0.#####", Globalization.CultureInfo.InvariantCulture)
                     Else
-                        Parameters = Parameters & "," & ValueArray(Ind).ToString("E")
+                        Parameters = Parameters & "," & ValueArray(Ind).ToString("E", Globalization.CultureInfo.InvariantCulture)
                     End If
                 End If
             Next Ind
@@ -329,9 +329,9 @@ Public Class Form1
                         ' gives 1000 Hz. The frequency minimum of 0.01 keeps start above zero.
                         MyIndex(Ind) = Convert.ToDouble(StartNumericUpDown.Value) * Convert.ToDouble(StopNumericUpDown.Value / StartNumericUpDown.Value) ^ Convert.ToDouble(Ind / (PointsNumericUpDown.Value - 1))
                     End If
-                    ' The instrument gets the value rounded to two decimals, while MyIndex keeps
-                    ' the unrounded value for the table and the X axis.
-                    UPVCommand("SOURce:FREQuency " & MyIndex(Ind).ToString("0.00") & " HZ")
+                    ' The instrument gets the value rounded to two decimals, with "." whatever the
+                    ' culture, while MyIndex keeps the unrounded value for the table and the X axis.
+                    UPVCommand("SOURce:FREQuency " & MyIndex(Ind).ToString("0.00", Globalization.CultureInfo.InvariantCulture) & " HZ")
                 Else
                     ' Voltage points are always spaced linearly in the entered unit. In log mode
                     ' the unit is dBV, so equal dB steps give logarithmic spacing in volts. For
@@ -339,10 +339,10 @@ Public Class Form1
                     MyIndex(Ind) = Convert.ToDouble(StartNumericUpDown.Value + Ind * (StopNumericUpDown.Value - StartNumericUpDown.Value) / (PointsNumericUpDown.Value - 1))
                     If LinRadioButton.Checked Then
                         MySweepUnit = "V"
-                        UPVCommand("SOURce:VOLTage " & MyIndex(Ind).ToString("0.00") & " V")
+                        UPVCommand("SOURce:VOLTage " & MyIndex(Ind).ToString("0.00", Globalization.CultureInfo.InvariantCulture) & " V")
                     Else
                         MySweepUnit = "dBV"
-                        UPVCommand("SOURce:VOLTage " & MyIndex(Ind).ToString("0.00") & " DBV")
+                        UPVCommand("SOURce:VOLTage " & MyIndex(Ind).ToString("0.00", Globalization.CultureInfo.InvariantCulture) & " DBV")
                     End If
                 End If
                 ' Print Frequency

@@ -135,6 +135,9 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub SweepReadsBothChannelsAndStoresGraphs()
+        ' A culture with a decimal comma must not change the numbers sent.
+        Dim Culture As Globalization.CultureInfo = Globalization.CultureInfo.CurrentCulture
+        Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Using Firmware As New Firmware(), Window As New THD_Sweep.Form1()
             ShowAndLoad(Window)
             Window.Channel2CheckBox.Checked = True
@@ -166,6 +169,7 @@ Public Class Form1Tests
                 Next
             Next
         End Using
+        Globalization.CultureInfo.CurrentCulture = Culture
     End Sub
 
     <Fact>
