@@ -179,11 +179,11 @@ Public Class Form1
             ' so every value is sent once.
             For Ind = 1 To MaxInd
                 If Ind < ValueArray.Length Then
-                    ' Values below 1e9, which includes all negative dB values, are written with at
-                    ' most five decimals. For example, -80.123456 becomes "-80.12346". Larger
+                    ' Values below 1e9, which includes all negative dB values, are written like the
+                    ' first value, so small ones such as micro-volt levels keep their digits. Larger
                     ' values are written in exponent format. Both use "." whatever the culture.
                     If ValueArray(Ind) < 1000000000 Then
-                        Parameters = Parameters & "," & ValueArray(Ind).ToString("0.#####", Globalization.CultureInfo.InvariantCulture)
+                        Parameters = Parameters & "," & ValueArray(Ind).ToString(Globalization.CultureInfo.InvariantCulture)
                     Else
                         Parameters = Parameters & "," & ValueArray(Ind).ToString("E", Globalization.CultureInfo.InvariantCulture)
                     End If
@@ -339,7 +339,8 @@ Public Class Form1
                     MyIndex(Ind) = Convert.ToDouble(StartNumericUpDown.Value + Ind * (StopNumericUpDown.Value - StartNumericUpDown.Value) / (PointsNumericUpDown.Value - 1))
                     If LinRadioButton.Checked Then
                         MySweepUnit = "V"
-                        UPVCommand("SOURce:VOLTage " & MyIndex(Ind).ToString("0.00", Globalization.CultureInfo.InvariantCulture) & " V")
+                        ' Volts keep the six decimals the Start and Stop boxes allow.
+                        UPVCommand("SOURce:VOLTage " & MyIndex(Ind).ToString("0.######", Globalization.CultureInfo.InvariantCulture) & " V")
                     Else
                         MySweepUnit = "dBV"
                         UPVCommand("SOURce:VOLTage " & MyIndex(Ind).ToString("0.00", Globalization.CultureInfo.InvariantCulture) & " DBV")
