@@ -85,7 +85,7 @@ Public Class Form1
         Dim AllValues As String = UPVQuery("SENSE6:DATA" & Channel.ToString & "?")
         ' Takes the word after the first space. A reply without a space throws
         ' IndexOutOfRangeException.
-        Return AllValues.Split(New Char() {" "c})(1)
+        Return AllValues.Split(" "c)(1)
     End Function
 
     Private Function GetTHD(ByVal Channel As Byte) As Double
@@ -97,7 +97,7 @@ Public Class Form1
         ' Stores trace data into UPx
         Dim ChannelsAscii As Char() = {"A"c, "B"c}
         Dim AllValues As String = Assemble(YValues, YValues.Length)
-        UPVCommand("TRAC:SWE" & SweepGraph.ToString & ":STORE:" & CStr(ChannelsAscii(Channel - 1)) & "Y " & AllValues)
+        UPVCommand("TRAC:SWE" & SweepGraph.ToString & ":STORE:" & ChannelsAscii(Channel - 1) & "Y " & AllValues)
     End Sub
 
     Private Sub WriteTrace(ByVal SweepGraph As Byte, ByVal Channel As Byte, ByVal Scan As Integer, ByVal YValues As Double())
@@ -105,7 +105,7 @@ Public Class Form1
         Dim ChannelsAscii As Char() = {"A"c, "B"c}
         UPVCommand("DISP:SWE" & SweepGraph.ToString & ":SCAN " & Scan.ToString)
         Dim AllValues As String = Assemble(YValues, YValues.Length)
-        UPVCommand("TRAC:SWE" & SweepGraph.ToString & ":STORE:" & CStr(ChannelsAscii(Channel - 1)) & "Y " & AllValues)
+        UPVCommand("TRAC:SWE" & SweepGraph.ToString & ":STORE:" & ChannelsAscii(Channel - 1) & "Y " & AllValues)
     End Sub
 
     Private Sub SetXAxis(ByVal SweepGraph As Byte, ByVal Channel As Byte, ByVal XValues As Double())
@@ -153,12 +153,12 @@ Public Class Form1
             End If
         End If
 
-        AllValues = "TRAC:SWE" & SweepGraph.ToString & ":STORE:" & CStr(ChannelsAscii(Channel - 1)) & "X " & Assemble(XValues, XValues.Length)
+        AllValues = "TRAC:SWE" & SweepGraph.ToString & ":STORE:" & ChannelsAscii(Channel - 1) & "X " & Assemble(XValues, XValues.Length)
         UPVCommand(AllValues)
     End Sub
 
     Private Function ToValField(ByVal AllValues As String) As Double()
-        Dim Values As String() = AllValues.Split(CChar(","))
+        Dim Values As String() = AllValues.Split(","c)
         Dim i As Integer
         Dim MultiVals(Values.Length - 1) As Double
         For i = 0 To Values.Length - 1
