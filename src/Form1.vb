@@ -111,7 +111,6 @@ Public Class Form1
     Private Sub SetXAxis(ByVal SweepGraph As Byte, ByVal Channel As Byte, ByVal XValues As Double())
         ' Sets UPx Sweep Grap X-Axis
         Dim ChannelsAscii As Char() = {"A"c, "B"c}
-        Dim AllValues As String
         Dim LeftValue As Double
         Dim RightValue As Double
         ' The axis limits are always in ascending order. A sweep from 10000 Hz down to 100 Hz
@@ -153,8 +152,7 @@ Public Class Form1
             End If
         End If
 
-        AllValues = "TRAC:SWE" & SweepGraph.ToString & ":STORE:" & ChannelsAscii(Channel - 1) & "X " & Assemble(XValues, XValues.Length)
-        UPVCommand(AllValues)
+        UPVCommand("TRAC:SWE" & SweepGraph.ToString & ":STORE:" & ChannelsAscii(Channel - 1) & "X " & Assemble(XValues, XValues.Length))
     End Sub
 
     Private Function ToValField(ByVal AllValues As String) As Double()
