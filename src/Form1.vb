@@ -253,7 +253,7 @@ Public Class Form1
         Dim ChA As String() = {"1_THD", "1_D2", "1_D3", "1_D4", "1_D5", "1_D6", "1_D7", "1_D8", "1_D9", "1_Level"}
         Dim ChB As String() = {"2_THD", "2_D2", "2_D3", "2_D4", "2_D5", "2_D6", "2_D7", "2_D8", "2_D9", "2_Level"}
         ' Each array holds one slot per sweep point, indices 0 to Points-1.
-        Dim MyIndex(Convert.ToInt32(PointsNumericUpDown.Value - 1)) As Double
+        Dim MySweepValues(Convert.ToInt32(PointsNumericUpDown.Value - 1)) As Double
         Dim MyADist(Convert.ToInt32(PointsNumericUpDown.Value - 1)) As SweepCollection
         Dim MyBDist(Convert.ToInt32(PointsNumericUpDown.Value - 1)) As SweepCollection
         Dim MyARMS(Convert.ToInt32(PointsNumericUpDown.Value - 1)) As Double
@@ -320,32 +320,33 @@ Public Class Form1
                     If LinRadioButton.Checked Then
                         ' Linear spacing. For 100 Hz to 10000 Hz with 21 points the step is 495
                         ' Hz. Points has a minimum of 2, so N-1 is never zero.
-                        MyIndex(Ind) = Convert.ToDouble(StartNumericUpDown.Value + Ind * (StopNumericUpDown.Value - StartNumericUpDown.Value) / (PointsNumericUpDown.Value - 1))
+                        MySweepValues(Ind) = Convert.ToDouble(StartNumericUpDown.Value + Ind * (StopNumericUpDown.Value - StartNumericUpDown.Value) / (PointsNumericUpDown.Value - 1))
                     Else
                         ' Geometric spacing: start * (stop/start)^(Ind/(N-1)). For 100 Hz to 10000
                         ' Hz with 21 points, each step multiplies by 10^0.1 ≈ 1.259 and Ind = 10
                         ' gives 1000 Hz. The frequency minimum of 0.01 keeps start above zero.
-                        MyIndex(Ind) = Convert.ToDouble(StartNumericUpDown.Value) * Convert.ToDouble(StopNumericUpDown.Value / StartNumericUpDown.Value) ^ Convert.ToDouble(Ind / (PointsNumericUpDown.Value - 1))
+                        MySweepValues(Ind) = Convert.ToDouble(StartNumericUpDown.Value) * Convert.ToDouble(StopNumericUpDown.Value / StartNumericUpDown.Value) ^ Convert.ToDouble(Ind / (PointsNumericUpDown.Value - 1))
                     End If
                     ' The instrument gets the value rounded to two decimals, with "." whatever the
-                    ' culture, while MyIndex keeps the unrounded value for the table and the X axis.
-                    UPVCommand("SOURce:FREQuency " & MyIndex(Ind).ToString("0.00", Globalization.CultureInfo.InvariantCulture) & " HZ")
+                    ' culture, while MySweepValues keeps the unrounded value for the table and the X
+                    ' axis.
+                    UPVCommand("SOURce:FREQuency " & MySweepValues(Ind).ToString("0.00", Globalization.CultureInfo.InvariantCulture) & " HZ")
                 Else
                     ' Voltage points are always spaced linearly in the entered unit. In log mode
                     ' the unit is dBV, so equal dB steps give logarithmic spacing in volts. For
                     ' example, -80 to 0 dBV over 21 points is 4 dB per step.
-                    MyIndex(Ind) = Convert.ToDouble(StartNumericUpDown.Value + Ind * (StopNumericUpDown.Value - StartNumericUpDown.Value) / (PointsNumericUpDown.Value - 1))
+                    MySweepValues(Ind) = Convert.ToDouble(StartNumericUpDown.Value + Ind * (StopNumericUpDown.Value - StartNumericUpDown.Value) / (PointsNumericUpDown.Value - 1))
                     If LinRadioButton.Checked Then
                         MySweepUnit = "V"
                         ' Volts keep the six decimals the Start and Stop boxes allow.
-                        UPVCommand("SOURce:VOLTage " & MyIndex(Ind).ToString("0.######", Globalization.CultureInfo.InvariantCulture) & " V")
+                        UPVCommand("SOURce:VOLTage " & MySweepValues(Ind).ToString("0.######", Globalization.CultureInfo.InvariantCulture) & " V")
                     Else
                         MySweepUnit = "dBV"
-                        UPVCommand("SOURce:VOLTage " & MyIndex(Ind).ToString("0.00", Globalization.CultureInfo.InvariantCulture) & " DBV")
+                        UPVCommand("SOURce:VOLTage " & MySweepValues(Ind).ToString("0.00", Globalization.CultureInfo.InvariantCulture) & " DBV")
                     End If
                 End If
                 ' Print Frequency
-                FrequencyTextBox.Text = MyIndex(Ind).ToString("0.######")
+                FrequencyTextBox.Text = MySweepValues(Ind).ToString("0.######")
                 ' Print step
                 StepTextBox.Text = (Ind + 1).ToString
                 ' Update screen
@@ -357,7 +358,7 @@ Public Class Form1
                 UPVCommand("INIT:CONT OFF;*WAI")
 
                 Dim MyRow As DataRow = ResultData.Tables("Distortion").NewRow
-                MyRow.Item("Frequency") = MyIndex(Ind)
+                MyRow.Item("Frequency") = MySweepValues(Ind)
 
                 If Channel1CheckBox.Checked Then
                     ' Get data from UPx
@@ -402,10 +403,10 @@ Public Class Form1
             If Channel1CheckBox.Checked Then
                 ' SetXAxis also stores the X values for the channel, so every graph gets the same
                 ' sweep points as its Y trace.
-                SetXAxis(1, 1, MyIndex)
-                SetXAxis(2, 1, MyIndex)
-                SetXAxis(3, 1, MyIndex)
-                SetXAxis(4, 1, MyIndex)
+                SetXAxis(1, 1, MySweepValues)
+                SetXAxis(2, 1, MySweepValues)
+                SetXAxis(3, 1, MySweepValues)
+                SetXAxis(4, 1, MySweepValues)
 
                 WriteTrace(1, 1, 0, MyATHD)
                 WriteTrace(2, 1, MyARMS)
@@ -416,10 +417,10 @@ Public Class Form1
                 WriteTrace(4, 1, 0, ExtractTrace(MyADist, 2))
             End If
             If Channel2CheckBox.Checked Then
-                SetXAxis(1, 2, MyIndex)
-                SetXAxis(2, 2, MyIndex)
-                SetXAxis(3, 2, MyIndex)
-                SetXAxis(4, 2, MyIndex)
+                SetXAxis(1, 2, MySweepValues)
+                SetXAxis(2, 2, MySweepValues)
+                SetXAxis(3, 2, MySweepValues)
+                SetXAxis(4, 2, MySweepValues)
 
                 WriteTrace(1, 2, 0, MyBTHD)
                 WriteTrace(2, 2, MyBRMS)
