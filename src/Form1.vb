@@ -550,7 +550,7 @@ Public Class Form1
                     ' has no logarithm and maps to the -240 floor. Both values are computed before
                     ' the ranges change, because changing Minimum or Maximum clamps Value. Above
                     ' 19.95 V the result passes the 26 dBV maximum (20 V gives 26.02), so it is
-                    ' capped at 26.
+                    ' capped at the box's maximum.
                     StartValue = 20 * Math.Log10(Convert.ToDouble(StartNumericUpDown.Value))
                 Else
                     StartValue = -240
@@ -567,12 +567,12 @@ Public Class Form1
                 StartNumericUpDown.Minimum = -240
                 StartNumericUpDown.Increment = 1
                 StartNumericUpDown.DecimalPlaces = 2
-                StartNumericUpDown.Value = New Decimal(Math.Min(StartValue, 26))
+                StartNumericUpDown.Value = New Decimal(Math.Min(StartValue, StartNumericUpDown.Maximum))
                 StopNumericUpDown.Maximum = 26
                 StopNumericUpDown.Increment = 1
                 StopNumericUpDown.Minimum = -240
                 StopNumericUpDown.DecimalPlaces = 2
-                StopNumericUpDown.Value = New Decimal(Math.Min(StopValue, 26))
+                StopNumericUpDown.Value = New Decimal(Math.Min(StopValue, StopNumericUpDown.Maximum))
             Else
                 ' Change to lin Volt
                 If StartNumericUpDown.Value > -240 Then
