@@ -138,38 +138,41 @@ Public Class Form1Tests
         ' A culture with a decimal comma must not change the numbers sent.
         Dim Culture As Globalization.CultureInfo = Globalization.CultureInfo.CurrentCulture
         Globalization.CultureInfo.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Using Firmware As New Firmware(), Window As New THD_Sweep.Form1()
-            ShowAndLoad(Window)
-            Window.Channel2CheckBox.Checked = True
-            Window.PointsNumericUpDown.Value = 3
-            Sweep(Window).Close()
-            Assert.True(Firmware.Saw("SOURce:FREQuency 1000.00 HZ"))
-            Dim Rows As DataRow() = CType(GetType(THD_Sweep.Form1).GetField("ResultData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Window), DataSet).Tables("Distortion").Select()
-            Assert.Equal({100.0, 1000.0, 10000.0}, Rows.Select(Function(Row) Math.Round(CDbl(Row("Frequency")), 6)))
-            For Channel As Integer = 1 To 2
-                Dim Letter As String = If(Channel = 1, "A", "B")
-                Dim Traces As String() = Firmware.Replies("TRACE:BAR:LOAD:" & Letter & "Y?")
-                For Point As Integer = 0 To 2
-                    Dim Trace As String() = Traces(Point).Split(","c)
-                    For Harmonic As Integer = 2 To 9
-                        Assert.Equal(Val(Trace(Harmonic - 1)), Rows(Point)(Channel & "_D" & Harmonic))
-                    Next
-                    Assert.Equal(Val(Firmware.Replies("SENSE:DATA" & Channel & "?")(Point)), Rows(Point)(Channel & "_THD"))
-                    Assert.Equal(Val(Firmware.Replies("SENSE6:DATA" & Channel & "?")(Point)), Rows(Point)(Channel & "_Level"))
-                Next
-                ' Graphs 1 to 4 hold THD, level, D2 and D3 over the sweep points.
-                Dim Columns As String() = {"THD", "Level", "D2", "D3"}
-                For Graph As Integer = 1 To 4
-                    Dim Stored As Double() = Firmware.Values("TRAC:SWE" & Graph & ":STORE:" & Letter & "Y")
-                    Dim Axis As Double() = Firmware.Values("TRAC:SWE" & Graph & ":STORE:" & Letter & "X")
+        Try
+            Using Firmware As New Firmware(), Window As New THD_Sweep.Form1()
+                ShowAndLoad(Window)
+                Window.Channel2CheckBox.Checked = True
+                Window.PointsNumericUpDown.Value = 3
+                Sweep(Window).Close()
+                Assert.True(Firmware.Saw("SOURce:FREQuency 1000.00 HZ"))
+                Dim Rows As DataRow() = CType(GetType(THD_Sweep.Form1).GetField("ResultData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Window), DataSet).Tables("Distortion").Select()
+                Assert.Equal({100.0, 1000.0, 10000.0}, Rows.Select(Function(Row) Math.Round(CDbl(Row("Frequency")), 6)))
+                For Channel As Integer = 1 To 2
+                    Dim Letter As String = If(Channel = 1, "A", "B")
+                    Dim Traces As String() = Firmware.Replies("TRACE:BAR:LOAD:" & Letter & "Y?")
                     For Point As Integer = 0 To 2
-                        Assert.Equal(CDbl(Rows(Point)(Channel & "_" & Columns(Graph - 1))), Stored(Point), 0.00001)
-                        Assert.Equal(CDbl(Rows(Point)("Frequency")), Axis(Point), 0.00001)
+                        Dim Trace As String() = Traces(Point).Split(","c)
+                        For Harmonic As Integer = 2 To 9
+                            Assert.Equal(Val(Trace(Harmonic - 1)), Rows(Point)(Channel & "_D" & Harmonic))
+                        Next
+                        Assert.Equal(Val(Firmware.Replies("SENSE:DATA" & Channel & "?")(Point)), Rows(Point)(Channel & "_THD"))
+                        Assert.Equal(Val(Firmware.Replies("SENSE6:DATA" & Channel & "?")(Point)), Rows(Point)(Channel & "_Level"))
+                    Next
+                    ' Graphs 1 to 4 hold THD, level, D2 and D3 over the sweep points.
+                    Dim Columns As String() = {"THD", "Level", "D2", "D3"}
+                    For Graph As Integer = 1 To 4
+                        Dim Stored As Double() = Firmware.Values("TRAC:SWE" & Graph & ":STORE:" & Letter & "Y")
+                        Dim Axis As Double() = Firmware.Values("TRAC:SWE" & Graph & ":STORE:" & Letter & "X")
+                        For Point As Integer = 0 To 2
+                            Assert.Equal(CDbl(Rows(Point)(Channel & "_" & Columns(Graph - 1))), Stored(Point), 0.00001)
+                            Assert.Equal(CDbl(Rows(Point)("Frequency")), Axis(Point), 0.00001)
+                        Next
                     Next
                 Next
-            Next
-        End Using
-        Globalization.CultureInfo.CurrentCulture = Culture
+            End Using
+        Finally
+            Globalization.CultureInfo.CurrentCulture = Culture
+        End Try
     End Sub
 
     <Fact>
